@@ -1,0 +1,28 @@
+Option Explicit On
+Imports System.Windows
+Public Class clsAccess
+
+    Public Acc As Object
+    Sub AccessObject()
+        On Error GoTo L0
+        ' Fails when no instance is running; the error jumps to L0, which starts a new one.
+        Acc = GetObject(, "access.application")
+        Exit Sub
+
+L0:
+        Err.Clear()
+        Acc = CreateObject("access.application")
+    End Sub
+    Public Shared Sub CompressByAccess(ByVal sDB As String, ByVal sDBtmp As String, sPassWord As String)
+        Dim Application As New Microsoft.Office.Interop.Access.Application
+        ' methode Compact Database applicable uniquement sur l'objet DBEngine
+        With Application
+            ' The password goes in the connect string so the protected source file can be opened.
+            .DBEngine.CompactDatabase(sDB, sDBtmp, System.Reflection.Missing.Value, System.Reflection.Missing.Value, ";pwd=" & sPassWord)
+        End With
+
+        Forms.Application.DoEvents()
+    End Sub
+
+
+End Class
