@@ -26,16 +26,17 @@ namespace solvetra
         // resolved only at run time and a missing registration fails here, before any file is
         // touched.
         objectType = Type.GetTypeFromCLSID(new Guid("DE88C160-FF2C-11D1-BB6F-00C04FAE22DA"));
+        objectType ??= typeof(JRO.JetEngine);
         objActiveXObject = Activator.CreateInstance(objectType);
         //'Database to be Compacted and Repaired
         //'Path of Source Database including FileName
             strCurrentDirectory = Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
 
-            // GetDirectoryName already ends in a separator for a drive root, so one is added only
+            // GetDirectoryName already ends in a separator for a root folder, so one is added only
             // when absent, to keep the file names below joined correctly.
-            if (!strCurrentDirectory.EndsWith("\\"))
+            if (!strCurrentDirectory.EndsWith(Path.DirectorySeparatorChar))
             {
-                strCurrentDirectory += "\\";
+                strCurrentDirectory += Path.DirectorySeparatorChar;
             }
             
             strFilenameIn  = strCurrentDirectory + "ci-archive.mdb";

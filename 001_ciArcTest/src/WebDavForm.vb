@@ -1,0 +1,3 @@
+Public Class WebDavForm
+
+End Class
