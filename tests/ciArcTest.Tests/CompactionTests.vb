@@ -13,11 +13,21 @@ Public Class CompactionTests
     <Fact>
     Sub StartShowsTitleTabsImagesAndIcon()
         Dim title = "", tabs = "", images = False
-        Ui.Run(Sub(form)
-                   title = form.Text
-                   tabs = form.TabPage1.Text & "|" & form.TabPage2.Text
-                   images = form.bnCompactSingle.Image IsNot Nothing AndAlso form.bnCompactMulti.Image IsNot Nothing AndAlso form.Icon IsNot Nothing
-               End Sub)
+        Ui.OnUiThread(Sub()
+                          Dim timer As New Windows.Forms.Timer With {.Interval = 50}
+                          AddHandler timer.Tick,
+                              Sub()
+                                  Dim form = Application.OpenForms.OfType(Of ciArcTest.Form1).FirstOrDefault(Function(f) f.Visible)
+                                  If form Is Nothing Then Return
+                                  timer.Stop()
+                                  title = form.Text
+                                  tabs = form.TabPage1.Text & "|" & form.TabPage2.Text
+                                  images = form.bnCompactSingle.Image IsNot Nothing AndAlso form.bnCompactMulti.Image IsNot Nothing AndAlso form.Icon IsNot Nothing
+                                  form.Close()
+                              End Sub
+                          timer.Start()
+                          Call New ciArcTest.My.MyApplication().Run({})
+                      End Sub)
         Assert.StartsWith("CI-Archive Helper Tool --- Version: ", title)
         Assert.Equal("Base Functions|Extended Functions", tabs)
         Assert.True(images)
