@@ -23,8 +23,8 @@ namespace solvetra
         string strFilenameBackup;
 
         // The COM object is created from its CLSID and held as dynamic, so CompactDatabase is
-        // resolved only at run time and a missing registration fails here, before any file is
-        // touched.
+        // resolved only at run time. Where no COM class answers for the CLSID (no COM here), the
+        // JRO stand-in is created instead.
         objectType = Type.GetTypeFromCLSID(new Guid("DE88C160-FF2C-11D1-BB6F-00C04FAE22DA"));
         objectType ??= typeof(JRO.JetEngine);
         objActiveXObject = Activator.CreateInstance(objectType);
