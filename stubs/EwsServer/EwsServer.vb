@@ -23,7 +23,7 @@ Public Module Program
 End Module
 
 ''' <summary>An EWS error reply: ResponseClass Error with this ResponseCode and MessageText.</summary>
-Public Class EwsError
+Friend Class EwsError
     Inherits Exception
     Public ReadOnly Property Code As String
 
@@ -102,7 +102,7 @@ Public Class EwsServer
     End Sub
 
     ''' <summary>The content of the response message for one operation.</summary>
-    Public Function Reply(operation As XElement) As Object
+    Private Function Reply(operation As XElement) As Object
         Select Case operation.Name.LocalName
             Case "FindItem"
                 Return FindItem(operation)
@@ -151,7 +151,7 @@ Public Class EwsServer
     End Function
 
     ''' <summary>True when the item meets the EWS restriction element.</summary>
-    Public Function Matches(restriction As XElement, item As MailItem) As Boolean
+    Private Function Matches(restriction As XElement, item As MailItem) As Boolean
         Dim parts = restriction.Elements().ToList()
         Select Case restriction.Name.LocalName
             Case "And"
@@ -244,7 +244,7 @@ Public Class EwsServer
 End Class
 
 ''' <summary>One .eml file of the mail folder.</summary>
-Public Class MailItem
+Friend Class MailItem
     Public File As String
     Public Id As String
     Public Mime As MimeMessage
