@@ -1,3 +1,5 @@
+' Part of the replacement for the Independentsoft.Exchange client library: the search restrictions,
+' written as EWS Restriction XML.
 Imports System.Xml
 Imports System.Xml.Linq
 

@@ -1,3 +1,5 @@
+' Part of the replacement for the Independentsoft.Exchange client library: the folder, item, property
+' and paging types that ciArcTest uses.
 Imports System.Xml.Linq
 
 Namespace Independentsoft.Exchange
