@@ -8,8 +8,8 @@ Imports System.Text
 ''' </summary>
 Public Class Form1
     ''' <summary>
-    ''' Set by the Cancel button. It is checked only by the Inbox and Outbox list loops and by their
-    ''' Catch blocks.
+    ''' Set by the Cancel button and cleared when a list or delete run starts. It is checked only by
+    ''' the Inbox and Outbox list loops and by their Catch blocks.
     ''' </summary>
     Dim myCancel As Boolean = False
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -34,7 +34,7 @@ Public Class Form1
                     If Not String.IsNullOrEmpty(tbSubject.Text) Then
                         ' This is a client-side filter: the subject must start with tbSubject's
                         ' text, case-sensitive under the current culture.
-                        If Not message.Subject.StartsWith(tbSubject.Text) Then
+                        If message.Subject Is Nothing OrElse Not message.Subject.StartsWith(tbSubject.Text) Then
                             blnShow = False
                         End If
                     End If
@@ -101,12 +101,13 @@ Public Class Form1
                     If Not .FileName.ToLower.EndsWith("ci-archive.mdb") Then
                         If cbUseMSAccess.Checked Then
                             Try
-                                ' The inner Catch only shows the error. Execution then continues
-                                ' to the rename steps below.
+                                ' The inner Catch shows the error and ends the run before the
+                                ' rename steps below.
                                 clsAccess.CompressByAccess(OrgFileName, CompFileName, "<ARCHIVE_DB_PASSWORD>")
                                 TextBox1.Text &= Environment.NewLine & OrgFileName & " Finished Compacting Database!"
                             Catch ex As Exception
                                 MessageBox.Show(ex.ToString)
+                                Exit Sub
                             End Try
                         Else
                             Dim jetEngine As New JRO.JetEngine
@@ -126,6 +127,7 @@ Public Class Form1
                                 TextBox1.Text &= Environment.NewLine & OrgFileName & " Finished Compacting Database!"
                             Catch ex As Exception
                                 MessageBox.Show(ex.ToString)
+                                Exit Sub
                             End Try
                         Else
                             Dim jetEngine As New JRO.JetEngine
@@ -167,6 +169,7 @@ Public Class Form1
         Dim credential As New NetworkCredential(tbuser.Text, tbPass.Text)
         Dim service As New Independentsoft.Exchange.Service(tbServer.Text, credential)
         TextBox1.Clear()
+        myCancel = False
         Try
             TextBox1.Text &= "Start1 ... " & Now.ToString & Environment.NewLine
             ' DoEvents lets the text show and lets a Cancel click run while this handler blocks
@@ -193,8 +196,7 @@ Public Class Form1
             For i = 0 To response.Items.Count - 1
                 TextBox1.Text &= "Start4 ... " & Now.ToString & Environment.NewLine
                 Application.DoEvents()
-                ' myCancel is only ever set to True and never reset, so after one Cancel every
-                ' later list run stops at its first item.
+                ' A Cancel click during this run, handled by DoEvents, stops the list here.
                 If myCancel Then
                     TextBox1.Text &= "USER-CANCEL"
                     Exit Sub
@@ -300,16 +302,18 @@ Public Class Form1
 
         Catch ex As Independentsoft.Exchange.ServiceRequestException
 
-            Console.WriteLine("Error: " + ex.Message)
-            Console.WriteLine("Error: " + ex.XmlMessage)
+            TextBox1.Text &= "Error: " + ex.Message & Environment.NewLine
+            TextBox1.Text &= "Error: " + ex.XmlMessage & Environment.NewLine
 
             Console.Read()
 
         Catch ex As System.Net.WebException
 
-            Console.WriteLine("Error: " + ex.Message)
+            TextBox1.Text &= "Error: " + ex.Message & Environment.NewLine
             Console.Read()
 
+        Catch ex As UnauthorizedAccessException
+            TextBox1.Text &= "Error: " + ex.Message & Environment.NewLine
         End Try
     End Sub
 
@@ -347,6 +351,7 @@ Public Class Form1
                                         TextBox1.Text &= Environment.NewLine & .FileNames(i) & "Finished Compacting Database!"
                                     Catch ex As Exception
                                         MessageBox.Show(ex.ToString)
+                                        Throw
                                     End Try
                                 Else
                                     Dim jetEngine As New JRO.JetEngine
@@ -361,6 +366,7 @@ Public Class Form1
                                         TextBox1.Text &= Environment.NewLine & .FileNames(i) & "Finished Compacting Database!"
                                     Catch ex As Exception
                                         MessageBox.Show(ex.ToString)
+                                        Throw
                                     End Try
 
                                 Else
@@ -721,7 +727,7 @@ Public Class Form1
                 MessageBox.Show(ex.ToString)
             End Try
         Catch ex As Exception
-
+            MessageBox.Show("Error: " + ex.Message)
         End Try
     End Sub
 
@@ -729,6 +735,7 @@ Public Class Form1
         Dim credential As New NetworkCredential(tbuser.Text, tbPass.Text)
         Dim service As New Independentsoft.Exchange.Service(tbServer.Text, credential)
         TextBox1.Clear()
+        myCancel = False
         Try
             TextBox1.Text &= "Start1 ... " & Now.ToString & Environment.NewLine
             Application.DoEvents()
@@ -809,6 +816,7 @@ Public Class Form1
         Dim credential As New NetworkCredential(tbuser.Text, tbPass.Text)
         Dim service As New Independentsoft.Exchange.Service(tbServer.Text, credential)
         TextBox1.Clear()
+        myCancel = False
         Try
             TextBox1.Text &= "Start1 ... " & Now.ToString & Environment.NewLine
             Application.DoEvents()

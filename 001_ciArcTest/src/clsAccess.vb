@@ -17,8 +17,13 @@ L0:
         Dim Application As New Microsoft.Office.Interop.Access.Application
         ' methode Compact Database applicable uniquement sur l'objet DBEngine
         With Application
-            ' The password goes in the connect string so the protected source file can be opened.
-            .DBEngine.CompactDatabase(sDB, sDBtmp, System.Reflection.Missing.Value, System.Reflection.Missing.Value, ";pwd=" & sPassWord)
+            Try
+                ' The password goes in the connect string so the protected source file can be opened.
+                .DBEngine.CompactDatabase(sDB, sDBtmp, System.Reflection.Missing.Value, System.Reflection.Missing.Value, ";pwd=" & sPassWord)
+            Finally
+                ' Quit ends the Access instance started above, also when the compaction fails.
+                .Quit()
+            End Try
         End With
 
         Forms.Application.DoEvents()

@@ -33,6 +33,10 @@ End Namespace
 Namespace Microsoft.Office.Interop.Access
     Public Class Application
         Public ReadOnly Property DBEngine As New Dao.DBEngine
+
+        ''' <summary>Ends the Access instance; the stand-in starts no Access process, so nothing is left to end.</summary>
+        Public Sub Quit()
+        End Sub
     End Class
 End Namespace
 

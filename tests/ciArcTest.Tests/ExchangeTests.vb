@@ -55,8 +55,9 @@ Public Class ExchangeTests
         Mail("j.doe", "inbox", "1", "Mustermann Angebot")
         Mail("j.doe", "inbox", "2", "mustermann klein")
         Mail("j.doe", "inbox", "3", "Status report")
+        IO.File.WriteAllText(Path.Combine(root, "j.doe", "inbox", "4.eml"), "From: max@company.com" & vbCrLf & vbCrLf & "No subject" & vbCrLf)
         Dim run = Click(Sub(form) form.tbSubject.Text = "Muster", Function(form) form.Button1)
-        Assert.StartsWith("Objekte: 3", run.Output)
+        Assert.StartsWith("Objekte: 4", run.Output)
         Assert.Equal(1, Count(run.Output, "Subject = "))
         Assert.Contains("Subject = Mustermann Angebot", run.Output)
         Assert.Contains("From = Max Mustermann", run.Output)
@@ -89,11 +90,21 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
-    Sub CancelStopsTheListRunsAfterIt()
+    Sub CancelStopsTheRunningListAndNotTheNextOne()
         Mail("user@company.com", "inbox", "1", "Invoice 4711")
-        Dim run = Click(Sub(form) form.TextBox2.Text = "user@company.com", Function(form) form.Button4, Function(form) form.Button3)
-        Assert.EndsWith("USER-CANCEL", run.Output)
-        Assert.DoesNotContain("Subject = ", run.Output)
+        Dim cancelled = ""
+        Dim run = Click(Sub(form)
+                            form.TextBox2.Text = "user@company.com"
+                            form.BeginInvoke(Sub() form.Button4.PerformClick())
+                        End Sub, Function(form) form.Button3,
+                        Function(form)
+                            cancelled = form.TextBox1.Text
+                            Return form.Button3
+                        End Function)
+        Assert.EndsWith("USER-CANCEL", cancelled)
+        Assert.DoesNotContain("Subject = ", cancelled)
+        Assert.Contains("Subject = Invoice 4711", run.Output)
+        Assert.DoesNotContain("USER-CANCEL", run.Output)
     End Sub
 
     <Fact>
@@ -109,6 +120,12 @@ Public Class ExchangeTests
             Dim written = Directory.GetFiles(".").Select(Function(f) IO.File.ReadAllText(f)).OrderBy(Function(t) t)
             Assert.Equal(wanted.OrderBy(Function(t) t), written)
             Assert.True(IO.File.Exists("c:\message0.eml") AndAlso IO.File.Exists("c:\message1.eml"))
+            ' A folder in the way refuses the file with access denied, as a drive root without write rights does.
+            IO.File.Delete("c:\message0.eml")
+            Directory.CreateDirectory("c:\message0.eml")
+            Dim refused = Click(Sub(form)
+                                End Sub, Function(form) form.bnDownload)
+            Assert.Contains("Error: Access to the path", refused.Output)
         Finally
             Environment.CurrentDirectory = before
         End Try
