@@ -141,6 +141,8 @@ namespace solvetra
                 Console.WriteLine("---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR--");
 
                     Console.WriteLine(string.Format("ERROR: {0} ", e.ToString()));
+                    // A failed compaction ends with exit code 1, so a scheduler or caller sees it.
+                    Environment.ExitCode = 1;
 
                     ProjectData.ClearProjectError();
                     }
