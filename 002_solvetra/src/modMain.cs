@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using System.Diagnostics;
-using Microsoft.VisualBasic.CompilerServices;
 
 namespace solvetra
 {
@@ -134,17 +133,11 @@ namespace solvetra
                         
                     } catch (Exception ex) 
             {
-                // This records the exception the way Visual Basic error handling does, and the
-                // record is cleared once it is reported.
-                ProjectData.SetProjectError(ex);
-                Exception e = ex;
                 Console.WriteLine("---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR---ERROR--");
 
-                    Console.WriteLine(string.Format("ERROR: {0} ", e.ToString()));
+                    Console.WriteLine(string.Format("ERROR: {0} ", ex.ToString()));
                     // A failed compaction ends with exit code 1, so a scheduler or caller sees it.
                     Environment.ExitCode = 1;
-
-                    ProjectData.ClearProjectError();
                     }
                 }
     }
