@@ -4,12 +4,12 @@ Public Class clsAccess
 
     Public Acc As Object
     Sub AccessObject()
-        On Error GoTo L0
-        ' Fails when no instance is running; the error jumps to L0, which starts a new one.
+        On Error GoTo CreateNew
+        ' Fails when no instance is running; the error jumps to CreateNew, which starts a new one.
         Acc = GetObject(, "access.application")
         Exit Sub
 
-L0:
+CreateNew:
         Err.Clear()
         Acc = CreateObject("access.application")
     End Sub
