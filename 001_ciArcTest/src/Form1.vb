@@ -623,18 +623,18 @@ Public Class Form1
         Dim andFilters As New Generic.List(Of Independentsoft.Exchange.Restriction)
 
         Dim myDatePropPath As Independentsoft.Exchange.PropertyPath = ItemPropertyPath.LastModifiedTime
-        Dim packageProps2 As New Generic.List(Of Independentsoft.Exchange.PropertyPath)
-        packageProps2.Add(MessagePropertyPath.InternetMessageId)
-        packageProps2.Add(ItemPropertyPath.ParentId)
-        packageProps2.Add(MessagePropertyPath.IsRead)
-        packageProps2.Add(ItemPropertyPath.ItemClass)
-        packageProps2.Add(ItemPropertyPath.Subject)
-        packageProps2.Add(MessagePropertyPath.Sender)
-        packageProps2.Add(MessagePropertyPath.From)
-        packageProps2.Add(ItemPropertyPath.LastModifiedTime)
-        packageProps2.Add(ItemPropertyPath.CreatedTime)
-        packageProps2.Add(MessagePropertyPath.ReceivedTime)
-        packageProps2.Add(MessagePropertyPath.SentTime)
+        Dim packageProps As New Generic.List(Of Independentsoft.Exchange.PropertyPath)
+        packageProps.Add(MessagePropertyPath.InternetMessageId)
+        packageProps.Add(ItemPropertyPath.ParentId)
+        packageProps.Add(MessagePropertyPath.IsRead)
+        packageProps.Add(ItemPropertyPath.ItemClass)
+        packageProps.Add(ItemPropertyPath.Subject)
+        packageProps.Add(MessagePropertyPath.Sender)
+        packageProps.Add(MessagePropertyPath.From)
+        packageProps.Add(ItemPropertyPath.LastModifiedTime)
+        packageProps.Add(ItemPropertyPath.CreatedTime)
+        packageProps.Add(MessagePropertyPath.ReceivedTime)
+        packageProps.Add(MessagePropertyPath.SentTime)
 
         Try
             myDatePropPath = ItemPropertyPath.LastModifiedTime
@@ -688,9 +688,9 @@ Public Class Form1
                     ' sorted result.
                     Dim ourView As New Independentsoft.Exchange.IndexedPageView(offset, Independentsoft.Exchange.IndexBasePoint.Beginning, pageSize)
                     ' Searches StandardFolder.AllItems and requests only the properties in
-                    ' packageProps2, not every property.
+                    ' packageProps, not every property.
                     Dim findResults As FindItemResponse = service.FindItem(StandardFolder.AllItems,
-                                        packageProps2,
+                                        packageProps,
                                         finalFilter,
                                         sortOrder,
                                         ourView)
